@@ -4,8 +4,10 @@ Imports System.Reflection
 Module Ayuda
     Private Const Miembros As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 
+    ' A field, or the property that a WithEvents field is compiled to.
     Function LeeCampo(ByVal obj As Object, ByVal nombre As String) As Object
-        Return obj.GetType().GetField(nombre, Miembros).GetValue(obj)
+        Dim campo As FieldInfo = obj.GetType().GetField(nombre, Miembros)
+        Return If(campo IsNot Nothing, campo.GetValue(obj), obj.GetType().GetProperty(nombre, Miembros).GetValue(obj))
     End Function
 
     Sub PonCampo(ByVal obj As Object, ByVal nombre As String, ByVal valor As Object)

@@ -1,3 +1,4 @@
+<Collection("Programas")>
 Public Class ConfiguracionTests
 
     <Fact>
