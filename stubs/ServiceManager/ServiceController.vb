@@ -73,6 +73,8 @@ Namespace Global.System.ServiceProcess
         Public Sub Start()
             Refresh()
             If oEstado <> ServiceControllerStatus.Stopped Then Throw New InvalidOperationException("El servicio " & cNombre & " no esta detenido.")
+            ' A lock file left by a service process that was killed would keep mono-service from starting.
+            File.Delete(FicheroBloqueo)
             Dim inicio As New ProcessStartInfo("mono-service", "-l:""" & FicheroBloqueo & """ """ & cImagen & """")
             inicio.UseShellExecute = False
             inicio.WorkingDirectory = Path.GetDirectoryName(cImagen)
