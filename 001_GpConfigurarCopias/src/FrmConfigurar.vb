@@ -41,7 +41,7 @@ Public Class FrmConfigurar
         cTextoLog &= cFicheroGenerado & "■"
         cTextoLog &= cTipo & "■"
         cTextoLog &= cIdError & "■"
-        cTextoLog &= cTextoAviso.Replace(vbCrLf, "")
+        cTextoLog &= cTextoAviso.Replace(vbCrLf, "").Replace(vbLf, "")
         Dim oFicheroGpCopiaError As IO.StreamWriter = File.AppendText(cRutaConfiguracionError)
         oFicheroGpCopiaError.WriteLine(cTextoLog)
         ' Cerramos el fichero
@@ -76,9 +76,9 @@ Public Class FrmConfigurar
                 oListViewItem.SubItems.Add(aCampos(2))
                 oListViewItem.SubItems.Add(aCampos(5))
             Next
-            FinEspera(False)
-            FinEspera()
         End If
+        FinEspera(False)
+        FinEspera()
     End Function
 
     Private Function GuardaRutaEnElRegistro() As Boolean
@@ -699,7 +699,7 @@ Public Class FrmConfigurar
         Dim nIndex As Integer
 
         If oChtodas.Checked Then
-            For Each nIndex In olBaseDatos.CheckedIndices
+            For Each nIndex In olBaseDatos.CheckedIndices.Cast(Of Integer)().ToArray()
                 olBaseDatos.SetItemChecked(nIndex, False)
             Next
             oChtodas.Checked = True

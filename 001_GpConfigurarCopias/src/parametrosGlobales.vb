@@ -52,7 +52,7 @@ Friend Module parametrosGlobales
 
             For i As Integer = 0 To Subfolder.GetUpperBound(0)
 
-                Dim index As Integer = Subfolder(i).LastIndexOf("\")
+                Dim index As Integer = Subfolder(i).LastIndexOf(System.IO.Path.DirectorySeparatorChar)
                 Dim Carpeta As String = Subfolder(i).Substring(index + 1, Subfolder(i).Length - (index + 1))
                 Dim Iindex As Integer = noRecursive.IndexOf(Carpeta.ToUpper.Trim)
 

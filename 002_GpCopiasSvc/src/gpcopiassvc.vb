@@ -99,7 +99,7 @@ Public Class GpCopiasSvc
         cRegistro = cRegistro + cFicheroGenerado + "■"
         cRegistro = cRegistro + cTipo + "■"
         cRegistro = cRegistro + cIdError + "■"
-        cRegistro = cRegistro + cTextoAviso.Replace(Chr(13) & Chr(10), "")
+        cRegistro = cRegistro + cTextoAviso.Replace(Chr(13) & Chr(10), "").Replace(Chr(10), "")
 
         Dim file As System.IO.StreamWriter = System.IO.File.AppendText(cRutaConfiguracionError)
         file.WriteLine(cRegistro)

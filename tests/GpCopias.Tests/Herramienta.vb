@@ -1,5 +1,5 @@
-' FrmConfigurar opened as the program opens it (its default instance, shown), with its message boxes answered
-' as a person would and their texts kept.
+' FrmConfigurar opened as the program opens it (its default instance, shown), on a new gpcopia.ini unless told
+' otherwise, with its message boxes and dialogs answered as a person would and the message boxes' texts kept.
 Public Class Herramienta
     Implements IDisposable
     Public Shared ReadOnly CarpetaConfiguracion As String = Application.StartupPath.ToUpper & "\gpcopia"
@@ -8,7 +8,11 @@ Public Class Herramienta
     Public Respuesta As DialogResult = DialogResult.OK
     Private WithEvents oReloj As New Timer
 
-    Public Sub New()
+    Public Shared ReadOnly Ini As String = CarpetaConfiguracion & "\gpcopia.ini"
+    Public Shared ReadOnly Avisos As String = CarpetaConfiguracion & "\aviso.ini"
+
+    Public Sub New(Optional ByVal configuracionNueva As Boolean = True)
+        If configuracionNueva AndAlso File.Exists(Ini) Then File.Delete(Ini)
         oReloj.Interval = 100
         oReloj.Start()
         Form = Global.GpConfigurarCopias.My.MyProject.Forms.FrmConfigurar
@@ -18,8 +22,8 @@ Public Class Herramienta
 
     Private Sub oReloj_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles oReloj.Tick
         For Each caja As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If caja.GetType().Name = "MessageBoxForm" AndAlso caja.Visible Then
-                Mensajes.Add(CStr(LeeCampo(caja, "msgbox_text")))
+            If caja.Modal AndAlso caja.Visible Then
+                If caja.GetType().Name = "MessageBoxForm" Then Mensajes.Add(CStr(LeeCampo(caja, "msgbox_text")))
                 caja.DialogResult = Respuesta
             End If
         Next
@@ -38,6 +42,14 @@ Public Class Herramienta
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Form.IsDisposed Then Form.Close()
         Espera(Function() Application.OpenForms.Count = 0, 5)
+        ' Closing starts the service: let it come up before the next test looks at it.
+        Dim servicio As Object = LeeCampo(Form, "servicio")
+        If servicio IsNot Nothing Then
+            Espera(Function()
+                       servicio.Refresh()
+                       Return servicio.Status <> 2
+                   End Function, 35)
+        End If
         oReloj.Dispose()
     End Sub
 End Class

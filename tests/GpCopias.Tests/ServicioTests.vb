@@ -31,6 +31,8 @@ Public Class ServicioTests
             Assert.Contains("Stopped", Entorno.Servicio("query"))
             Assert.True(herramienta.Form.BtnAceptar.Enabled)
         End Using
+        ' Closing the tool starts the service again.
+        Assert.Contains("Running", Entorno.Servicio("query"))
     End Sub
 
     <Fact>
