@@ -11,6 +11,8 @@ Public Class CopiaProgramadaTests
     Private Shared Sub ConfiguraYAcepta(ByVal herramienta As Herramienta, ByVal ruta As String, ByVal ajustes As Action(Of FrmConfigurar))
         If File.Exists(Herramienta.Avisos) Then File.Delete(Herramienta.Avisos)
         herramienta.Form.BtnConfigurar.PerformClick()
+        ' As a person would, accept once the tool shows the service stopped: it can't be started while stopping.
+        Assert.True(Herramienta.Espera(Function() herramienta.Form.cEstServicio.Text = "DETENIDO"))
         herramienta.Form.cRutaCopia.Text = ruta
         ajustes(herramienta.Form)
         If Date.Now.Second > 45 Then Threading.Thread.Sleep((61 - Date.Now.Second) * 1000)

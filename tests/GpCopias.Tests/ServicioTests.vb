@@ -40,6 +40,7 @@ Public Class ServicioTests
         Entorno.Servicio("start")
         Using herramienta As New Herramienta
             herramienta.Form.BtnConfigurar.PerformClick()
+            Assert.True(Herramienta.Espera(Function() herramienta.Form.cEstServicio.Text = "DETENIDO"))
             herramienta.Form.BtnAceptar.PerformClick()
 
             Assert.Contains("¿Estan correctos los datos?", herramienta.Mensajes)
