@@ -86,6 +86,7 @@ Public Class FrmConfigurar
         clave = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("system\CurrentControlSet\Services\gpcopiassvc", True)
         clave.SetValue("RutaConfiguracion", cRutaConfiguracion)
         clave.SetValue("RutaConfiguracionError", cRutaConfiguracionError)
+        clave.Close()
 
     End Function
 

@@ -13,6 +13,9 @@ Public Class CopiaProgramadaTests
         herramienta.Form.BtnConfigurar.PerformClick()
         ' As a person would, accept once the tool shows the service stopped: it can't be started while stopping.
         Assert.True(Herramienta.Espera(Function() herramienta.Form.cEstServicio.Text = "DETENIDO"))
+        ' Installed anew, the service's key holds no paths but those that this Aceptar writes.
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SYSTEM\CurrentControlSet\Services\GpCopiasSvc")
+        Entorno.Servicio("install", """" & Path.Combine(Entorno.Carpeta, "GpCopiasSvc.exe") & """")
         herramienta.Form.cRutaCopia.Text = ruta
         ajustes(herramienta.Form)
         If Date.Now.Second > 45 Then Threading.Thread.Sleep((61 - Date.Now.Second) * 1000)
@@ -26,7 +29,9 @@ Public Class CopiaProgramadaTests
     End Function
 
     Private Shared Function EsperaCorrecto() As String()
-        Herramienta.Espera(Function() Eventos("CORRECTO").Any(), 90)
+        If Not Herramienta.Espera(Function() Eventos("CORRECTO").Any(), 90) Then
+            Assert.Fail("No CORRECTO event. " & Entorno.Servicio("query") & If(File.Exists(Herramienta.Avisos), File.ReadAllText(Herramienta.Avisos), "No aviso.ini"))
+        End If
         Return Eventos("CORRECTO").Single()
     End Function
 
