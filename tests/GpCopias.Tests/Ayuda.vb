@@ -18,6 +18,11 @@ Module Ayuda
         Return obj.GetType().GetMethod(nombre, Miembros).Invoke(obj, args)
     End Function
 
+    ' A new empty folder under the temporary folder.
+    Function CarpetaTemporal() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+    End Function
+
     ' The +5 shift of gpcopia.ini, written here apart from the programs' own Encripta2.
     Function Desplaza(ByVal texto As String, ByVal n As Integer) As String
         Return New String(texto.Select(Function(c) ChrW(AscW(c) + n)).ToArray())

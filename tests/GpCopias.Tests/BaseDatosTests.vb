@@ -20,7 +20,7 @@ Public Class BaseDatosTests
 
     <Fact>
     Public Sub LaCopiaRapidaDeUnaBaseEscribeSuBakConLosBytesDeSuFichero()
-        Dim ruta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim ruta As String = CarpetaTemporal()
         Using herramienta As New Herramienta
             herramienta.Form.cRutaCopia.Text = ruta
             herramienta.Form.olBaseDatos.SetItemChecked(1, True)

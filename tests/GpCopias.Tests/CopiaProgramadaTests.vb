@@ -15,7 +15,7 @@ Public Class CopiaProgramadaTests
         Assert.True(Herramienta.Espera(Function() herramienta.Form.cEstServicio.Text = "DETENIDO"))
         ' Installed anew, the service's key holds no paths but those that this Aceptar writes.
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SYSTEM\CurrentControlSet\Services\GpCopiasSvc")
-        Entorno.Servicio("install", """" & Path.Combine(Entorno.Carpeta, "GpCopiasSvc.exe") & """")
+        Entorno.Instala()
         herramienta.Form.cRutaCopia.Text = ruta
         ajustes(herramienta.Form)
         If Date.Now.Second > 45 Then Threading.Thread.Sleep((61 - Date.Now.Second) * 1000)
@@ -37,7 +37,7 @@ Public Class CopiaProgramadaTests
 
     <Fact>
     Public Sub ElDiaDeLaSemanaMarcadoCopiaTodasLasBasesComprimeDatosAvisaPorCorreoYParaConStop()
-        Dim ruta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim ruta As String = CarpetaTemporal()
         Dim datos As String = Directory.CreateDirectory(Path.Combine(ruta, "DATOS", "SUB")).Parent.FullName
         File.WriteAllText(Path.Combine(datos, "SUB", "b.txt"), "b")
         Dim asunto As String = Guid.NewGuid().ToString("N")
@@ -86,7 +86,7 @@ Public Class CopiaProgramadaTests
 
     <Fact>
     Public Sub ElDiaDelMesCopiaLasEmpresasMarcadasEnLaCarpetaDelMesYAnotaEl911DeLaQueFalta()
-        Dim ruta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim ruta As String = CarpetaTemporal()
         Dim fichero As String = Path.Combine(Entorno.Datos, "GpBusiness01.mdf")
         Dim dia As String = "-" & Date.Now.ToShortDateString.Replace("/", "")
         Try

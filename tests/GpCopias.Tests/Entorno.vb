@@ -23,7 +23,7 @@ Public Class Entorno
         Dim correo As New ProcessStartInfo("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox """ & Buzon & """")
         correo.UseShellExecute = False
         oCorreo = Process.Start(correo)
-        Servicio("install", """" & Path.Combine(Carpeta, "GpCopiasSvc.exe") & """")
+        Instala()
     End Sub
 
     Public Shared Function Lanza(ByVal programa As String, ByVal argumentos As String) As Process
@@ -32,6 +32,11 @@ Public Class Entorno
         inicio.RedirectStandardOutput = True
         Return Process.Start(inicio)
     End Function
+
+    ' Registers the tests' GpCopiasSvc.exe with the service manager's stand-in.
+    Public Shared Sub Instala()
+        Servicio("install", """" & Path.Combine(Carpeta, "GpCopiasSvc.exe") & """")
+    End Sub
 
     ' The service manager's stand-in as a command: install, start, stop or query.
     Public Shared Function Servicio(ByVal orden As String, Optional ByVal argumento As String = "GpCopiasSvc") As String

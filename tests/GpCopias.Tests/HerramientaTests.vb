@@ -98,7 +98,7 @@ Public Class HerramientaTests
 
     <Fact>
     Public Sub LaCopiaRapidaConTodasLasOpcionesComprimeBasesYDatosConClave()
-        Dim ruta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim ruta As String = CarpetaTemporal()
         Dim datos As String = Path.Combine(ruta, "DATOS")
         For Each fichero As String In {"a.txt", "SUB/b.txt", "TEMP/c.txt", "EMP/d.txt"}
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(datos, fichero)))
@@ -137,7 +137,7 @@ Public Class HerramientaTests
 
     <Fact>
     Public Sub UnaBaseQueFaltaEnElServidorDejaElError911YElMensajeDeError()
-        Dim ruta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim ruta As String = CarpetaTemporal()
         Dim fichero As String = Path.Combine(Entorno.Datos, "GpBusiness01.mdf")
         Using herramienta As New Herramienta
             herramienta.Form.cRutaCopia.Text = ruta

@@ -1,7 +1,7 @@
 ' The rules that GpCopiasSvc's copy rests on, run in this process on its own code.
 <Collection("Programas")>
 Public Class ServicioReglasTests
-    Private ReadOnly cRuta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+    Private ReadOnly cRuta As String = CarpetaTemporal()
 
     Private Function Servicio() As Object
         Dim svc As Object = Activator.CreateInstance(GetType(GpCopiasSvc.InstallerGpCopiasSvc).Assembly.GetType("GpCopiasSvc.GpCopiasSvc"))

@@ -7,7 +7,7 @@ Public Class ServicioTests
     <Fact>
     Public Sub InstallRegistraElServicioConLosValoresDeSuInstalador()
         Registry.LocalMachine.DeleteSubKeyTree(ClaveServicio, False)
-        Entorno.Servicio("install", """" & Path.Combine(Entorno.Carpeta, "GpCopiasSvc.exe") & """")
+        Entorno.Instala()
 
         Dim instalador As New GpCopiasSvc.InstallerGpCopiasSvc()
         Dim servicio As Object = LeeCampo(instalador, "GpCopiasServiceInstaller1")
@@ -63,7 +63,7 @@ Public Class ServicioTests
                 Assert.True(herramienta.Form.IsDisposed)
             End Using
         Finally
-            Entorno.Servicio("install", """" & Path.Combine(Entorno.Carpeta, "GpCopiasSvc.exe") & """")
+            Entorno.Instala()
         End Try
     End Sub
 End Class
