@@ -33,7 +33,7 @@ Partial Class GpCopiasSvc
     'No lo modifique mediante el editor de código.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.ServiceName = "GpCopiasService"
+        Me.ServiceName = "GpCopiasSvc"
     End Sub
 
 End Class

@@ -67,26 +67,26 @@ Public Class GpCopiasSvc
             Dim mCliente As SmtpClient = New SmtpClient()
             Dim mMensaje As MailMessage = New MailMessage()
 
-            With mCliente
-                .Port = Val(npuerto)
-                .Host = cSmtp
-                .Credentials = New System.Net.NetworkCredential(cUsuMail, cClaMail)
-                .EnableSsl = False
-            End With
-
-            With mMensaje
-                .From = New MailAddress(cRemitente)
-                .To.Add(cDestinatario)
-                .Subject = "Aviso de GpCopias -" & cAsunto
-                .Body = cContenido & Chr(13) & Chr(10) & cTipo & Chr(13) & Chr(10) & cTextoAviso
-                .IsBodyHtml = False
-                .Priority = System.Net.Mail.MailPriority.Normal
-            End With
-
             Try
+                With mCliente
+                    .Port = Val(npuerto)
+                    .Host = cSmtp
+                    .Credentials = New System.Net.NetworkCredential(cUsuMail, cClaMail)
+                    .EnableSsl = False
+                End With
+
+                With mMensaje
+                    .From = New MailAddress(cRemitente)
+                    .To.Add(cDestinatario)
+                    .Subject = "Aviso de GpCopias -" & cAsunto
+                    .Body = cContenido & Chr(13) & Chr(10) & cTipo & Chr(13) & Chr(10) & cTextoAviso
+                    .IsBodyHtml = False
+                    .Priority = System.Net.Mail.MailPriority.Normal
+                End With
+
                 mCliente.Send(mMensaje)
                 cTextoAviso = cTextoAviso & ". Se envío un e-mail a: " & cDestinatario
-            Catch ex As SmtpException
+            Catch ex As Exception
                 cTextoAviso = cTextoAviso & ". No se envío el E-mail ocurrio el siguiente el error: " & ex.Message & " intentado enviar el e-mail al correo: " & cDestinatario & ""
             End Try
             mMensaje = Nothing
@@ -248,13 +248,12 @@ Public Class GpCopiasSvc
                             comando.CommandTimeout = nTiempoDeEspera
                             comando.ExecuteNonQuery()
                             connection.Close()
-                            lSeGenerolaCopia = True
+                            cTextoAviso = cTextoAviso & "GpBusiness" & aEmpresas(Pasada).Trim & ";"
                         Catch ex As SqlException
                             AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "ERROR", ex.Number, ex.Message)
                             lSeGenerolaCopia = False
                         End Try
                     End Using
-                    cTextoAviso = cTextoAviso & "GpBusiness" & aEmpresas(Pasada).Trim & ";"
                 Next
 
 
@@ -272,8 +271,6 @@ Public Class GpCopiasSvc
                     End If
                     Dim zip1 As New ZipFile(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip")
                     Try
-
-                        zip1.Dispose()
                         If cClaveZip <> "" Then
                             zip1.Password = cClaveZip
                         End If
@@ -295,6 +292,8 @@ Public Class GpCopiasSvc
                             cMsgZip = ". Se restauro el ultimo fichero base_de_datos" & cLugarDeLame & ".zip correcto"
                         End If
                         AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "ERROR", "ZIP Base de datos", ex.Message & cMsgZip)
+                    Finally
+                        zip1.Dispose()
                     End Try
                 End If
 
@@ -315,8 +314,6 @@ Public Class GpCopiasSvc
                     End If
                     Dim zip1 As New ZipFile(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip")
                     Try
-
-                        zip1.Dispose()
                         If cClaveZip <> "" Then
                             zip1.Password = cClaveZip
                         End If
@@ -349,6 +346,8 @@ Public Class GpCopiasSvc
                                         parametrosGlobales.Almacenalog(cPosiciBle, "FICHEROS-servicio.TXT")
                                         zip1.AddFile(cPosiciBle)
                                     End If
+                                Else
+                                    lInciencia = True
                                     cIncidencia = cIncidencia & cPosiciBle & "<b></b>" & Chr(13) & Chr(10)
                                 End If
                             Next
@@ -369,6 +368,8 @@ Public Class GpCopiasSvc
                         End If
                         AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "ERROR", "ZIP", ex.Message & cMsgZip)
                         parametrosGlobales.Almacenalog("Error en la grabacion del zip: " & ex.Message, "log.txt")
+                    Finally
+                        zip1.Dispose()
                     End Try
 
                     If lInciencia Then
@@ -415,6 +416,8 @@ Public Class GpCopiasSvc
             connection.Close()
         Catch ex As SqlException
             AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, "", "ERROR", ex.Number, ex.Message)
+        Finally
+            connection.Dispose()
         End Try
         If cBases <> "" Then
             cBases = Mid(cBases, 1, Len(cBases) - 1)
@@ -447,8 +450,8 @@ Public Class GpCopiasSvc
     End Sub
     Protected Overrides Sub OnPause()
         ' Aquí también necesitamos control del ciclo del temporizador.
-        comprobar = True
-        temporizador.Start()
+        comprobar = False
+        temporizador.Stop()
     End Sub
     Private Sub temporizador_elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles temporizador.Elapsed
         temporizador.Enabled = False
