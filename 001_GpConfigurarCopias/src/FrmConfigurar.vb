@@ -220,11 +220,13 @@ Public Class FrmConfigurar
             End If
             olBaseDatos.Items.Clear()
 
+        Finally
+            conn.Dispose()
         End Try
     End Sub
     Public Function CreaFicheroConDatosPorDefecto(Optional ByVal cCadena As String = "") As Boolean
         ' Crea el fichero de configuracion con los datos por defecto
-        Dim nCampo As Integer = IIf(cCadena = "", 0, nCampos)
+        Dim nCampo As Integer = IIf(cCadena = "", 0, Split(cCadena, ";").Length + 1)
 
         ' Campos por defecto
         If (nCampo <= 1) Then
@@ -317,7 +319,7 @@ Public Class FrmConfigurar
 
         ' Desincriptamos la cadena
         aDatosConfiguracion = Split(cDatosConfiguracion, "@")
-        If aDatosConfiguracion.Length = nCampos Then
+        If aDatosConfiguracion.Length > Split(cDatosConfiguracion, ";").Length Then
             cDatosConfiguracion = DesEncripta2(cDatosConfiguracion)
         End If
 
@@ -424,7 +426,7 @@ Public Class FrmConfigurar
         Dim i As Integer
 
         For i = 0 To olBaseDatos.Items.Count - 1
-            If ASCAN(aEmpresas, Replace(olBaseDatos.Items.Item(i).ToString.ToUpper, "GpBusiness", "")) > -1 Then
+            If ASCAN(aEmpresas, Replace(olBaseDatos.Items.Item(i).ToString.ToUpper, "GPBUSINESS", "")) > -1 Then
                 olBaseDatos.SetItemChecked(i, True)
             End If
         Next
@@ -556,8 +558,8 @@ Public Class FrmConfigurar
             cCadena &= cClaMail.Text & ";"
             cCadena &= cDestinatario.Text & ";"
             cCadena &= cRemitente.Text & ";"
-            cCadena &= cAsunto.Text & ";"
-            cCadena &= cContenido.Text & ";"
+            cCadena &= cAsunto.Text.Replace(";", ",") & ";"
+            cCadena &= cContenido.Text.Replace(";", ",") & ";"
             cCadena &= Trim(IIf(ochZip.Checked, "1", "0")) & ";"
             cCadena &= Trim(IIf(oChZipBasesDeDatos.Checked, "1", "0")) & ";"
             cCadena &= cClaveZip.Text.Trim
@@ -764,7 +766,7 @@ Public Class FrmConfigurar
                 cListaBases &= olBaseDatos.Items(nIndex) & "-"
             Next
         End If
-        cListaBases = Mid(cListaBases, 1, cListaBases.Length - 1)
+        If cListaBases <> "" Then cListaBases = Mid(cListaBases, 1, cListaBases.Length - 1)
         aEmpresasSeleccionadas = Split(cListaBases, "-", -1)
 
         Dim cCadenaConexion As String = "Data Source=" & (cServidor.Text.Trim & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario.Text.Trim & ";Password=" & cClave.Text.Trim)
@@ -830,8 +832,6 @@ Public Class FrmConfigurar
                 Dim cTexto As String = ""
                 Dim oZipBasesDeDatos As New ZipFile(cRutaCopia.Text.Trim & "\CopiaRapida\base_de_datos" & cDia & ".zip")
                 Try
-                    oZipBasesDeDatos.Dispose()
-
                     'SI EXISTE UNA CLAVE PARA LAS COPIAS EN ZIP, LO ESTABLEZCO AQUI
                     If cClaveZip.Text <> "" Then
                         oZipBasesDeDatos.Password = cClaveZip.Text
@@ -858,6 +858,8 @@ Public Class FrmConfigurar
                     End If
                     Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "ERROR", "ZIP Base de datos", ex.Message & cTexto)
                     lErrorBD = True
+                Finally
+                    oZipBasesDeDatos.Dispose()
                 End Try
             End If
 
@@ -878,8 +880,6 @@ Public Class FrmConfigurar
                 Dim lBuscaArchivo As Boolean
                 Dim cFicheroaEnviar As String
                 Try
-                    oZip.Dispose()
-
                     'SI EXISTE UNA CLAVE PARA LAS COPIAS EN ZIP, LO ESTABLEZCO AQUI
                     If cClaveZip.Text <> "" Then
                         oZip.Password = cClaveZip.Text
@@ -931,6 +931,8 @@ Public Class FrmConfigurar
                     End If
                     Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, ((cRutaCopia.Text.Trim & "\CopiaRapida")), "ERROR", "ZIP", ex.Message & cTexto)
                     lErrorBD = True
+                Finally
+                    oZip.Dispose()
                 End Try
                 If lZipExcedido Then
                     Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "INCIDENCIA", "ZIP", "Los siguientes ficheros no se traspasaron a la copia por superar el tamaño maximo permitido por el sistema operativo:" & "<b></b>" & vbCrLf & cFicherosZip)
@@ -1131,23 +1133,23 @@ Public Class FrmConfigurar
         Dim EnviarMail As New SmtpClient
 
         Mensaje = New MailMessage
-        With EnviarMail
-            .Port = Val(nPuerto.Text)
-            .Host = cSmtp.Text
-            'si requiere password
-            .Credentials = New NetworkCredential(cUsuMail.Text, cClaMail.Text)
-            .EnableSsl = False
-        End With
-
-        With Mensaje
-            .From = New MailAddress(cRemitente.Text)
-            .To.Add(cDestinatario.Text)
-            .Subject = cAsunto.Text
-            .Body = cContenido.Text
-            .IsBodyHtml = False 'pongo a true si el texto que contiene es html
-            .Priority = MailPriority.Normal
-        End With
         Try
+            With EnviarMail
+                .Port = Val(nPuerto.Text)
+                .Host = cSmtp.Text
+                'si requiere password
+                .Credentials = New NetworkCredential(cUsuMail.Text, cClaMail.Text)
+                .EnableSsl = False
+            End With
+
+            With Mensaje
+                .From = New MailAddress(cRemitente.Text)
+                .To.Add(cDestinatario.Text)
+                .Subject = cAsunto.Text
+                .Body = cContenido.Text
+                .IsBodyHtml = False 'pongo a true si el texto que contiene es html
+                .Priority = MailPriority.Normal
+            End With
             EnviarMail.Send(Mensaje)
             If (lSemuestraMsg = True) Then
                 MessageBox.Show("Se envío el E-mail de forma correcta")

@@ -20,7 +20,8 @@ Public Class FrmEspera
             End If
         End If
 
-        Timer1.Enabled = True
+        ' A closed form is disposed: its timer stays stopped.
+        Timer1.Enabled = Not Me.IsDisposed
         Application.DoEvents()
         Me.Refresh()
     End Sub

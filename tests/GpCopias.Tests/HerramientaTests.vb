@@ -2,13 +2,14 @@ Imports Ionic.Zip
 
 <Collection("Programas")>
 Public Class HerramientaTests
-    ' Each field of the form with a value other than its default, as Configurar lets a person set it.
+    ' Each field of the form with a value other than its default, as Configurar lets a person set it. A ';' (the
+    ' separator of gpcopia.ini) in the subject or the body comes back as ','.
     Private Shared ReadOnly Campos() As Tuple(Of String, Object) = {
         Tuple.Create("cServidor", CObj("127.0.0.1,14330")), Tuple.Create("cRutaCopia", CObj("/tmp/copias")),
         Tuple.Create("cHora", CObj("07:30")), Tuple.Create("cDiaCopia", CObj("15")), Tuple.Create("nTiempoEspera", CObj("90")),
         Tuple.Create("cRutaCarpetaDatos", CObj("/tmp/datos")), Tuple.Create("cSmtp", CObj("127.0.0.1")), Tuple.Create("nPuerto", CObj("2525")),
         Tuple.Create("cUsuMail", CObj("usuario")), Tuple.Create("cClaMail", CObj("claveCorreo")), Tuple.Create("cDestinatario", CObj("a@example.com,b@example.com")),
-        Tuple.Create("cRemitente", CObj("copias@example.com")), Tuple.Create("cAsunto", CObj("Copias")), Tuple.Create("cContenido", CObj("Informe")),
+        Tuple.Create("cRemitente", CObj("copias@example.com")), Tuple.Create("cAsunto", CObj("Copias;diarias")), Tuple.Create("cContenido", CObj("Informe;semanal")),
         Tuple.Create("cClaveZip", CObj("secreta")), Tuple.Create("oChMartes", CObj(True)), Tuple.Create("oChViernes", CObj(True)),
         Tuple.Create("oChPordia", CObj(True)), Tuple.Create("oChEmail", CObj(True)), Tuple.Create("ochZip", CObj(True)), Tuple.Create("oChZipBasesDeDatos", CObj(True))}
 
@@ -42,7 +43,7 @@ Public Class HerramientaTests
             Assert.Equal({"GpBusiness01"}, herramienta.Form.olBaseDatos.CheckedItems.Cast(Of String)())
             Assert.False(herramienta.Form.oChtodas.Checked OrElse herramienta.Form.ochTodosLosDias.Checked OrElse herramienta.Form.oChLunes.Checked)
             For Each campo As Tuple(Of String, Object) In Campos
-                Assert.Equal(campo.Item2, Valor(herramienta.Form, campo.Item1))
+                Assert.Equal(If(TypeOf campo.Item2 Is String, campo.Item2.Replace(";", ","), campo.Item2), Valor(herramienta.Form, campo.Item1))
             Next
         End Using
     End Sub
@@ -57,6 +58,14 @@ Public Class HerramientaTests
             Assert.Equal((anterior & ";").Split(";"c), herramienta.Form.DesEncripta2(File.ReadAllText(Herramienta.Ini)).Split(";"c))
             Assert.Equal({"/tmp/anterior", "08:15", "3", "Anterior"}, {herramienta.Form.cRutaCopia.Text, herramienta.Form.cHora.Text, herramienta.Form.cDiaCopia.Text, herramienta.Form.cAsunto.Text})
             Assert.Equal({"GpBusiness01"}, herramienta.Form.olBaseDatos.CheckedItems.Cast(Of String)())
+        End Using
+
+        ' An encoded file of an older version, two fields short, is decoded and completed.
+        Dim corto As String = anterior.Substring(0, anterior.LastIndexOf(";"c))
+        File.WriteAllText(Herramienta.Ini, Desplaza(corto, 5))
+        Using herramienta As New Herramienta(configuracionNueva:=False)
+            Assert.Equal((corto & ";0;").Split(";"c), herramienta.Form.DesEncripta2(File.ReadAllText(Herramienta.Ini)).Split(";"c))
+            Assert.Equal({"/tmp/anterior", "08:15", "3", "Anterior"}, {herramienta.Form.cRutaCopia.Text, herramienta.Form.cHora.Text, herramienta.Form.cDiaCopia.Text, herramienta.Form.cAsunto.Text})
         End Using
         File.Delete(Herramienta.Ini & ".cop")
     End Sub
@@ -149,6 +158,13 @@ Public Class HerramientaTests
             Finally
                 File.Move(fichero & ".fuera", fichero)
             End Try
+
+            ' With no database listed (the server could not be reached) the copy fails and the form comes back.
+            herramienta.Mensajes.Clear()
+            herramienta.Form.olBaseDatos.Items.Clear()
+            herramienta.Form.BtnCrearCopia.PerformClick()
+            Assert.True(Herramienta.Espera(Function() herramienta.Mensajes.Contains("Ocurrio un error al realizar la copia")))
+            Assert.True(herramienta.Form.Enabled)
         End Using
         Dim errores = File.ReadAllLines(Herramienta.Avisos).Select(Function(l) l.Split("■"c)).Where(Function(c) c(2).EndsWith("GpBusiness01") AndAlso c(3) = "ERROR")
         Assert.Equal("911", errores.Last()(4))
@@ -174,6 +190,15 @@ Public Class HerramientaTests
             herramienta.Form.nPuerto.Text = "2526"
             herramienta.Form.btnEnviar.PerformClick()
             Assert.Contains("No se envío el E-mail, compruebe el registro de eventos", herramienta.Mensajes)
+            Assert.Equal({"NO SE ENVIO EL E-MAIL", "ERROR"}, UltimoAviso().Skip(2).Take(2))
+
+            ' The sender left empty, as it starts, fails the same way.
+            herramienta.Mensajes.Clear()
+            Dim avisos As Integer = File.ReadAllLines(Herramienta.Avisos).Length
+            herramienta.Form.cRemitente.Text = ""
+            herramienta.Form.btnEnviar.PerformClick()
+            Assert.Contains("No se envío el E-mail, compruebe el registro de eventos", herramienta.Mensajes)
+            Assert.Equal(avisos + 1, File.ReadAllLines(Herramienta.Avisos).Length)
             Assert.Equal({"NO SE ENVIO EL E-MAIL", "ERROR"}, UltimoAviso().Skip(2).Take(2))
         End Using
     End Sub
