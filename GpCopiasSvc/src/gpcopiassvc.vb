@@ -34,7 +34,7 @@ Public Class GpCopiasSvc
     Private cViernes As String = "N"
     Private cSabado As String = "N"
     Private cDomingo As String = "N"
-    Private lAmacenaPordias As Boolean = False
+    Private lAlmacenaPorDias As Boolean = False
     Private nTiempoDeEspera As String = "60"
     Private cRutaCarpetaDatos As String = "C:\GPBUSINESS\DATOS"
 
@@ -52,9 +52,9 @@ Public Class GpCopiasSvc
     Private lSeCopiaBdEnZip As Boolean = False
     Private cClaveZip As String = ""
 
-    Private Function DevuelveEmpresasMarcadas(ByVal cEmpreas As String) As Boolean
+    Private Function DevuelveEmpresasMarcadas(ByVal cEmpresas As String) As Boolean
 
-        aEmpresas = Split(cEmpreas, "-")
+        aEmpresas = Split(cEmpresas, "-")
 
 
     End Function
@@ -69,7 +69,7 @@ Public Class GpCopiasSvc
 
             Try
                 With mCliente
-                    .Port = Val(npuerto)
+                    .Port = npuerto
                     .Host = cSmtp
                     .Credentials = New System.Net.NetworkCredential(cUsuMail, cClaMail)
                     .EnableSsl = False
@@ -79,7 +79,7 @@ Public Class GpCopiasSvc
                     .From = New MailAddress(cRemitente)
                     .To.Add(cDestinatario)
                     .Subject = "Aviso de GpCopias -" & cAsunto
-                    .Body = cContenido & Chr(13) & Chr(10) & cTipo & Chr(13) & Chr(10) & cTextoAviso
+                    .Body = cContenido & vbCrLf & cTipo & vbCrLf & cTextoAviso
                     .IsBodyHtml = False
                     .Priority = System.Net.Mail.MailPriority.Normal
                 End With
@@ -99,7 +99,7 @@ Public Class GpCopiasSvc
         cRegistro = cRegistro + cFicheroGenerado + "■"
         cRegistro = cRegistro + cTipo + "■"
         cRegistro = cRegistro + cIdError + "■"
-        cRegistro = cRegistro + cTextoAviso.Replace(Chr(13) & Chr(10), "").Replace(Chr(10), "")
+        cRegistro = cRegistro + cTextoAviso.Replace(vbCrLf, "").Replace(vbLf, "")
 
         Dim file As System.IO.StreamWriter = System.IO.File.AppendText(cRutaConfiguracionError)
         file.WriteLine(cRegistro)
@@ -117,12 +117,12 @@ Public Class GpCopiasSvc
     End Function
     Public Function CreaCopiaBasededatos() As Boolean
         Dim lSeGenerolaCopia As Boolean = True
-        Dim cLugarDeLame As String = ""
+        Dim cDia As String = ""
         Dim cMes As String = ""
         Dim cRutaOriginal As String = cRutaCopiaSeguridad
         Dim lSeContinua As Boolean = False
 
-        Dim cConeccionCadena As String = "Data Source=" & cServidor & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario & ";Password=" & cClave
+        Dim cCadenaConexion As String = "Data Source=" & cServidor & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario & ";Password=" & cClave
 
         parametrosGlobales.Almacenalog("Comienzo de la copia ", "log.txt")
 
@@ -164,14 +164,14 @@ Public Class GpCopiasSvc
 
         If cDiaDecopia <> "0" Then
             If cDiaDecopia = "30" Then
-                Dim dia30 As String = DateTime.DaysInMonth(DateTime.Now.Year, DateTime.Now.Month)
-                If dia30 < cDiaDecopia Then
-                    cDiaDecopia = dia30
+                Dim cDiasDelMes As String = DateTime.DaysInMonth(DateTime.Now.Year, DateTime.Now.Month)
+                If cDiasDelMes < cDiaDecopia Then
+                    cDiaDecopia = cDiasDelMes
                 End If
             ElseIf cDiaDecopia = "31" Then
-                Dim dia31 As String = DateTime.DaysInMonth(DateTime.Now.Year, DateTime.Now.Month)
-                If dia31 < cDiaDecopia Then
-                    cDiaDecopia = dia31
+                Dim cDiasDelMes As String = DateTime.DaysInMonth(DateTime.Now.Year, DateTime.Now.Month)
+                If cDiasDelMes < cDiaDecopia Then
+                    cDiaDecopia = cDiasDelMes
                 End If
             End If
 
@@ -221,30 +221,30 @@ Public Class GpCopiasSvc
             End Try
             If lSeGenerolaCopia Then
 
-                If lAmacenaPordias Then
-                    cLugarDeLame = "-" & Date.Now.ToShortDateString.Replace("/", "")
+                If lAlmacenaPorDias Then
+                    cDia = "-" & Date.Now.ToShortDateString.Replace("/", "")
                 Else
-                    cLugarDeLame = ""
+                    cDia = ""
                 End If
 
 
-                If aEmpresas(0).ToUpper().Trim().ToUpper = "TODAS" Then
+                If aEmpresas(0).ToUpper().Trim() = "TODAS" Then
                     Dim cEmpresasMarcadas = "TODAS-" & DevuelveBasedatos()
-                    aEmpresas = cEmpresasMarcadas.ToString().Trim().Split("-")
+                    aEmpresas = cEmpresasMarcadas.Trim().Split("-")
                 End If
 
                 parametrosGlobales.Almacenalog("Comienza la copia de la base de datos", "log.txt")
 
-                For Pasada As Integer = IIf(aEmpresas(0).ToUpper().Trim().ToUpper = "TODAS", 1, 0) To aEmpresas.Length - 1
+                For Pasada As Integer = IIf(aEmpresas(0).ToUpper().Trim() = "TODAS", 1, 0) To aEmpresas.Length - 1
                     Dim cConsulta = "BACKUP DATABASE @cBaseDatos TO DISK = @cFicheroCopia WITH  COPY_ONLY, NOFORMAT, INIT,NAME = N'-Copia de seguridad-',NOSKIP, NOREWIND, NOUNLOAD, STATS=10"
 
-                    Using connection As New SqlConnection(cConeccionCadena)
+                    Using connection As New SqlConnection(cCadenaConexion)
                         Try
                             connection.Open()
 
                             Dim comando As New SqlCommand(cConsulta, connection)
                             comando.Parameters.AddWithValue("@cBaseDatos", "GpBusiness" & aEmpresas(Pasada).Trim)
-                            comando.Parameters.AddWithValue("@cFicheroCopia", cRutaCopiaSeguridad & "\GpBusiness" & aEmpresas(Pasada).Trim & cLugarDeLame & ".bak")
+                            comando.Parameters.AddWithValue("@cFicheroCopia", cRutaCopiaSeguridad & "\GpBusiness" & aEmpresas(Pasada).Trim & cDia & ".bak")
                             comando.CommandTimeout = nTiempoDeEspera
                             comando.ExecuteNonQuery()
                             connection.Close()
@@ -258,42 +258,42 @@ Public Class GpCopiasSvc
 
 
                 '*************************************************************************************************************************************
-                ' Si se query almacenar las bases de datos en disco y comprimidas en zip
+                ' Si se quiere almacenar las bases de datos en disco y comprimidas en zip
                 '*************************************************************************************************************************************
                 If lSeCopiaBdEnZip And lSeGenerolaCopia Then
                     Dim cMsgZip = ""
                     parametrosGlobales.Almacenalog("Comienza la copia en zip de la base de datos", "log.txt")
-                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop") Then
-                        My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop")
+                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop") Then
+                        My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop")
                     End If
-                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip") Then
-                        My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip", cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop")
+                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip") Then
+                        My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip", cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop")
                     End If
-                    Dim zip1 As New ZipFile(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip")
+                    Dim oZipBasesDeDatos As New ZipFile(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip")
                     Try
                         If cClaveZip <> "" Then
-                            zip1.Password = cClaveZip
+                            oZipBasesDeDatos.Password = cClaveZip
                         End If
 
-                        For Each cotroArchivo In My.Computer.FileSystem.GetFiles(cRutaCopiaSeguridad, FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
-                            zip1.AddFile(cotroArchivo, "Bases_de_datos")
+                        For Each sFichero In My.Computer.FileSystem.GetFiles(cRutaCopiaSeguridad, FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
+                            oZipBasesDeDatos.AddFile(sFichero, "Bases_de_datos")
                         Next
-                        zip1.Save()
-                        cTextoAviso = cTextoAviso & ". Se creo la copia de las bases datos en el fichero base_de_datos" & cLugarDeLame & ".zip"
-                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop") Then
-                            My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop")
+                        oZipBasesDeDatos.Save()
+                        cTextoAviso = cTextoAviso & ". Se creo la copia de las bases datos en el fichero base_de_datos" & cDia & ".zip"
+                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop") Then
+                            My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop")
                         End If
-                        For Each cotroArchivo In My.Computer.FileSystem.GetFiles(cRutaCopiaSeguridad, FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
-                            My.Computer.FileSystem.DeleteFile(cotroArchivo)
+                        For Each sFichero In My.Computer.FileSystem.GetFiles(cRutaCopiaSeguridad, FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
+                            My.Computer.FileSystem.DeleteFile(sFichero)
                         Next
                     Catch ex As Exception
-                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop") Then
-                            My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip.cop", cRutaCopiaSeguridad & "\base_de_datos" & cLugarDeLame & ".zip")
-                            cMsgZip = ". Se restauro el ultimo fichero base_de_datos" & cLugarDeLame & ".zip correcto"
+                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop") Then
+                            My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip.cop", cRutaCopiaSeguridad & "\base_de_datos" & cDia & ".zip")
+                            cMsgZip = ". Se restauro el ultimo fichero base_de_datos" & cDia & ".zip correcto"
                         End If
                         AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "ERROR", "ZIP Base de datos", ex.Message & cMsgZip)
                     Finally
-                        zip1.Dispose()
+                        oZipBasesDeDatos.Dispose()
                     End Try
                 End If
 
@@ -302,40 +302,40 @@ Public Class GpCopiasSvc
                 ' Si se quiere guardar la copia en formato zip.
                 '*************************************************************************************************************************************
                 If lSeCopiaEnZip Then
-                    Dim lInciencia As Boolean = False
+                    Dim lIncidencia As Boolean = False
                     Dim cIncidencia = ""
                     Dim cMsgZip = ""
                     parametrosGlobales.Almacenalog("Comienza la copia de la carpeta datos", "log.txt")
-                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop") Then
-                        My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop")
+                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop") Then
+                        My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop")
                     End If
-                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip") Then
-                        My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip", cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop")
+                    If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip") Then
+                        My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip", cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop")
                     End If
-                    Dim zip1 As New ZipFile(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip")
+                    Dim oZip As New ZipFile(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip")
                     Try
                         If cClaveZip <> "" Then
-                            zip1.Password = cClaveZip
+                            oZip.Password = cClaveZip
                         End If
-                        zip1.UseZip64WhenSaving = Zip64Option.Always
+                        oZip.UseZip64WhenSaving = Zip64Option.Always
                         parametrosGlobales.aFicherosCopia = New ArrayList
                         parametrosGlobales.aFicherosCopia.Clear()
                         parametrosGlobales.Recursive(cRutaCarpetaDatos, True)
                         If Not parametrosGlobales.aFicherosCopia Is Nothing Then
                             Dim cargar As Boolean = False
-                            Dim cPosiciBle As String
+                            Dim cFicheroaEnviar As String
                             Dim i As Integer
                             For i = 0 To (parametrosGlobales.aFicherosCopia.Count - 1)
-                                cPosiciBle = parametrosGlobales.aFicherosCopia(i)
+                                cFicheroaEnviar = parametrosGlobales.aFicherosCopia(i)
 
-                                If cPosiciBle.Length < 250 Then
+                                If cFicheroaEnviar.Length < 250 Then
 
                                     If i < parametrosGlobales.aFicherosCopia.Count - 1 Then
 
                                         If (parametrosGlobales.aFicherosCopia.IndexOf(parametrosGlobales.aFicherosCopia(i), (i + 1)) = -1) Then 'Devolvera -1 si no encuentra nada
                                             cargar = True
                                         Else
-                                            parametrosGlobales.Almacenalog(cPosiciBle, "DUPLICADOS.TXT")
+                                            parametrosGlobales.Almacenalog(cFicheroaEnviar, "DUPLICADOS.TXT")
                                             cargar = False
 
                                         End If
@@ -343,39 +343,39 @@ Public Class GpCopiasSvc
                                         cargar = True
                                     End If
                                     If cargar Then
-                                        parametrosGlobales.Almacenalog(cPosiciBle, "FICHEROS-servicio.TXT")
-                                        zip1.AddFile(cPosiciBle)
+                                        parametrosGlobales.Almacenalog(cFicheroaEnviar, "FICHEROS-servicio.TXT")
+                                        oZip.AddFile(cFicheroaEnviar)
                                     End If
                                 Else
-                                    lInciencia = True
-                                    cIncidencia = cIncidencia & cPosiciBle & "<b></b>" & Chr(13) & Chr(10)
+                                    lIncidencia = True
+                                    cIncidencia = cIncidencia & cFicheroaEnviar & "<b></b>" & vbCrLf
                                 End If
                             Next
                         End If
                         parametrosGlobales.Almacenalog("Comienza la grabacion del Zip", "log.txt")
-                        zip1.Save()
+                        oZip.Save()
                         parametrosGlobales.Almacenalog("Finaliza la grabacion del zip", "log.txt")
-                        cTextoAviso = cTextoAviso & ". Se creo la copia de datos en el fichero Datos" & cLugarDeLame & ".zip"
+                        cTextoAviso = cTextoAviso & ". Se creo la copia de datos en el fichero Datos" & cDia & ".zip"
 
-                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop") Then
-                            My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop")
+                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop") Then
+                            My.Computer.FileSystem.DeleteFile(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop")
                         End If
 
                     Catch ex As Exception
-                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop") Then
-                            My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip.cop", cRutaCopiaSeguridad & "\Datos" & cLugarDeLame & ".zip")
+                        If My.Computer.FileSystem.FileExists(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop") Then
+                            My.Computer.FileSystem.MoveFile(cRutaCopiaSeguridad & "\Datos" & cDia & ".zip.cop", cRutaCopiaSeguridad & "\Datos" & cDia & ".zip")
                             cMsgZip = ". Se restauro el último fichero Datos.zip, no se ha podido realizar la copia de la carpeta datos "
                         End If
                         AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "ERROR", "ZIP", ex.Message & cMsgZip)
                         parametrosGlobales.Almacenalog("Error en la grabacion del zip: " & ex.Message, "log.txt")
                     Finally
-                        zip1.Dispose()
+                        oZip.Dispose()
                     End Try
 
-                    If lInciencia Then
+                    If lIncidencia Then
                         parametrosGlobales.Almacenalog("Incidencia en directorios: " & cIncidencia, "log.txt")
-                        AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "INCIDENCIA", "ZIP", "Los siguientes ficheros no se traspasaron a la copia por superar el tamaño maximo permitido por el sistema operativo:<b></b>" & Chr(13) & Chr(10) & cIncidencia)
-                        lInciencia = False
+                        AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cRutaCopiaSeguridad, "INCIDENCIA", "ZIP", "Los siguientes ficheros no se traspasaron a la copia por superar el tamaño maximo permitido por el sistema operativo:<b></b>" & vbCrLf & cIncidencia)
+                        lIncidencia = False
                         cIncidencia = ""
                     End If
 
@@ -390,26 +390,26 @@ Public Class GpCopiasSvc
         cRutaCopiaSeguridad = cRutaOriginal
         Return lSeGenerolaCopia
     End Function
-    'Devolvio las empresas almacaneanas en el servidor
+    'Devuelve las empresas almacenadas en el servidor
     Private Function DevuelveBasedatos() As String
         Dim cBases As String = ""
-        Dim cConeccionCadena As String = "Data Source=" & cServidor & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario & ";Password=" & cClave
+        Dim cCadenaConexion As String = "Data Source=" & cServidor & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario & ";Password=" & cClave
 
 
-        Dim connection As New SqlConnection(cConeccionCadena)
+        Dim connection As New SqlConnection(cCadenaConexion)
         Try
 
             connection.Open()
-            Dim datase As New DataSet
-            Dim adaptador5 As New SqlDataAdapter("select * from master.dbo.sysdatabases order by name", _
+            Dim ds As New DataSet
+            Dim adaptador As New SqlDataAdapter("select * from master.dbo.sysdatabases order by name", _
                                 connection)
 
-            adaptador5.Fill(datase, "TablaMaster")
-            For bucle = 0 To datase.Tables("TablaMaster").Rows.Count - 1
-                If datase.Tables("Tablamaster").Rows(bucle).Item("name").ToString.ToUpper.IndexOf("GPBUSINESS") > -1 Then
+            adaptador.Fill(ds, "TablaMaster")
+            For bucle = 0 To ds.Tables("TablaMaster").Rows.Count - 1
+                If ds.Tables("Tablamaster").Rows(bucle).Item("name").ToString.ToUpper.IndexOf("GPBUSINESS") > -1 Then
 
                     cBases = cBases & _
-                                Right(datase.Tables("tablamaster").Rows(bucle).Item("name").ToString, 2) & _
+                                Right(ds.Tables("tablamaster").Rows(bucle).Item("name").ToString, 2) & _
                                 "-"
                 End If
             Next
@@ -434,7 +434,7 @@ Public Class GpCopiasSvc
 
         End Try
         comprobar = True
-        temporizador = New System.Timers.Timer(100)
+        temporizador = New System.Timers.Timer(intervalo)
         temporizador.Start()
 
     End Sub
@@ -487,8 +487,8 @@ Public Class GpCopiasSvc
 
                 End If
 
-            Catch Exx As Exception
-                parametrosGlobales.Almacenalog("Error en el temporizador: " & Exx.Message, "log.txt")
+            Catch ex As Exception
+                parametrosGlobales.Almacenalog("Error en el temporizador: " & ex.Message, "log.txt")
             End Try
         End If
         temporizador.Enabled = True
@@ -513,7 +513,7 @@ Public Class GpCopiasSvc
         cViernes = Mid(aDatosConfiguracion(8).ToString, 5, 1)
         cSabado = Mid(aDatosConfiguracion(8).ToString, 6, 1)
         cDomingo = Mid(aDatosConfiguracion(8).ToString, 7, 1)
-        lAmacenaPordias = IIf(aDatosConfiguracion(9).ToString.Trim = "S", True, False)
+        lAlmacenaPorDias = IIf(aDatosConfiguracion(9).ToString.Trim = "S", True, False)
         nTiempoDeEspera = aDatosConfiguracion(10).ToString.Trim
         cRutaCarpetaDatos = aDatosConfiguracion(11).ToString.Trim
         lEnviaMail = IIf(aDatosConfiguracion(12).ToString.Trim = 1, True, False)
