@@ -93,10 +93,10 @@ Partial Class FrmConfigurar
         Me.btnEnviar = New System.Windows.Forms.Button
         Me.TabRegistro = New System.Windows.Forms.TabPage
         Me.lblDescripcion = New System.Windows.Forms.TextBox
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.BtnEliminarHistorial = New System.Windows.Forms.Button
         Me.BtnReload = New System.Windows.Forms.Button
         Me.Label2 = New System.Windows.Forms.Label
-        Me.olEnventos = New System.Windows.Forms.ListView
+        Me.olEventos = New System.Windows.Forms.ListView
         Me.ColTipo = New System.Windows.Forms.ColumnHeader
         Me.ColId = New System.Windows.Forms.ColumnHeader
         Me.ColFecha = New System.Windows.Forms.ColumnHeader
@@ -808,10 +808,10 @@ Partial Class FrmConfigurar
         'TabRegistro
         '
         Me.TabRegistro.Controls.Add(Me.lblDescripcion)
-        Me.TabRegistro.Controls.Add(Me.Button1)
+        Me.TabRegistro.Controls.Add(Me.BtnEliminarHistorial)
         Me.TabRegistro.Controls.Add(Me.BtnReload)
         Me.TabRegistro.Controls.Add(Me.Label2)
-        Me.TabRegistro.Controls.Add(Me.olEnventos)
+        Me.TabRegistro.Controls.Add(Me.olEventos)
         Me.TabRegistro.Location = New System.Drawing.Point(4, 22)
         Me.TabRegistro.Name = "TabRegistro"
         Me.TabRegistro.Padding = New System.Windows.Forms.Padding(3)
@@ -831,18 +831,18 @@ Partial Class FrmConfigurar
         Me.lblDescripcion.TabIndex = 5
         Me.lblDescripcion.WordWrap = False
         '
-        'Button1
+        'BtnEliminarHistorial
         '
-        Me.Button1.BackgroundImage = CType(resources.GetObject("Button1.BackgroundImage"), System.Drawing.Image)
-        Me.Button1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
-        Me.Button1.FlatAppearance.BorderSize = 0
-        Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button1.Location = New System.Drawing.Point(35, 6)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(20, 20)
-        Me.Button1.TabIndex = 4
-        Me.ToolTip1.SetToolTip(Me.Button1, "Borra el historial de eventos")
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.BtnEliminarHistorial.BackgroundImage = CType(resources.GetObject("BtnEliminarHistorial.BackgroundImage"), System.Drawing.Image)
+        Me.BtnEliminarHistorial.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.BtnEliminarHistorial.FlatAppearance.BorderSize = 0
+        Me.BtnEliminarHistorial.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.BtnEliminarHistorial.Location = New System.Drawing.Point(35, 6)
+        Me.BtnEliminarHistorial.Name = "BtnEliminarHistorial"
+        Me.BtnEliminarHistorial.Size = New System.Drawing.Size(20, 20)
+        Me.BtnEliminarHistorial.TabIndex = 4
+        Me.ToolTip1.SetToolTip(Me.BtnEliminarHistorial, "Borra el historial de eventos")
+        Me.BtnEliminarHistorial.UseVisualStyleBackColor = True
         '
         'BtnReload
         '
@@ -866,15 +866,15 @@ Partial Class FrmConfigurar
         Me.Label2.TabIndex = 2
         Me.Label2.Text = "Descripción"
         '
-        'olEnventos
+        'olEventos
         '
-        Me.olEnventos.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColTipo, Me.ColId, Me.ColFecha, Me.ColHora, Me.ColFicheroGenerado, Me.ColAviso})
-        Me.olEnventos.Location = New System.Drawing.Point(6, 41)
-        Me.olEnventos.Name = "olEnventos"
-        Me.olEnventos.Size = New System.Drawing.Size(545, 232)
-        Me.olEnventos.TabIndex = 0
-        Me.olEnventos.UseCompatibleStateImageBehavior = False
-        Me.olEnventos.View = System.Windows.Forms.View.Details
+        Me.olEventos.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColTipo, Me.ColId, Me.ColFecha, Me.ColHora, Me.ColFicheroGenerado, Me.ColAviso})
+        Me.olEventos.Location = New System.Drawing.Point(6, 41)
+        Me.olEventos.Name = "olEventos"
+        Me.olEventos.Size = New System.Drawing.Size(545, 232)
+        Me.olEventos.TabIndex = 0
+        Me.olEventos.UseCompatibleStateImageBehavior = False
+        Me.olEventos.View = System.Windows.Forms.View.Details
         '
         'ColTipo
         '
@@ -1017,7 +1017,7 @@ Partial Class FrmConfigurar
     Friend WithEvents oGbConfiguracion As System.Windows.Forms.GroupBox
     Friend WithEvents cHora As System.Windows.Forms.MaskedTextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents olEnventos As System.Windows.Forms.ListView
+    Friend WithEvents olEventos As System.Windows.Forms.ListView
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents ColTipo As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColId As System.Windows.Forms.ColumnHeader
@@ -1056,7 +1056,7 @@ Partial Class FrmConfigurar
     Friend WithEvents ColFicheroGenerado As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColAviso As System.Windows.Forms.ColumnHeader
     Friend WithEvents BtnReload As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents BtnEliminarHistorial As System.Windows.Forms.Button
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents btnRefresBases As System.Windows.Forms.Button
     Friend WithEvents oChPordia As System.Windows.Forms.CheckBox

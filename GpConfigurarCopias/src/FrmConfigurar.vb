@@ -26,7 +26,7 @@ Public Class FrmConfigurar
     Private Function ASCAN(ByVal aArray() As String, ByVal aBusca As String) As Integer
         Dim nPosicion As Integer = -1
         For i As Integer = 0 To aArray.Length - 1
-            If InStr(aBusca, aArray(i).ToString.ToUpper, CompareMethod.Text) > 0 Then
+            If InStr(aBusca, aArray(i).ToUpper, CompareMethod.Text) > 0 Then
                 nPosicion = i
                 Exit For
             End If
@@ -66,10 +66,10 @@ Public Class FrmConfigurar
             Dim oListViewItem As ListViewItem
             Dim nItem As Integer
 
-            olEnventos.Items.Clear()
+            olEventos.Items.Clear()
             For nItem = 0 To (aRegistros.Length - 2)
                 aCampos = aRegistros(nItem).Split("■")
-                oListViewItem = olEnventos.Items.Add(aCampos(3))
+                oListViewItem = olEventos.Items.Add(aCampos(3))
                 oListViewItem.SubItems.Add(aCampos(4))
                 oListViewItem.SubItems.Add(aCampos(0))
                 oListViewItem.SubItems.Add(aCampos(1))
@@ -148,13 +148,13 @@ Public Class FrmConfigurar
         Me.KeyPreview = True
 
         ' Fichero de configuracion
-        cRutaConfiguracion = Application.StartupPath.ToUpper.ToString.Trim & "\gpcopia\gpcopia.ini"
-        cRutaConfiguracionError = Application.StartupPath.ToUpper.ToString.Trim & "\gpcopia\aviso.ini"
+        cRutaConfiguracion = Application.StartupPath.ToUpper.Trim & "\gpcopia\gpcopia.ini"
+        cRutaConfiguracionError = Application.StartupPath.ToUpper.Trim & "\gpcopia\aviso.ini"
 
         If Not File.Exists(cRutaConfiguracion) Then
             ' Crear el fichero
             Try
-                MkDir(Application.StartupPath.ToUpper.ToString.Trim & "\gpcopia")
+                MkDir(Application.StartupPath.ToUpper.Trim & "\gpcopia")
             Catch ex As Exception
 
             End Try
@@ -169,7 +169,7 @@ Public Class FrmConfigurar
         mostrarServicios()
         LeerDatosConfiguracion()
         ' cargar el log de eventos
-        With olEnventos
+        With olEventos
             .View = View.Details
             .FullRowSelect = True
             .GridLines = True
@@ -337,8 +337,7 @@ Public Class FrmConfigurar
                 MarcarBasesDeDatos(aDatosConfiguracion(4).ToString.Trim)
             End If
             cRutaCopia.Text = aDatosConfiguracion(5).ToString.Trim
-            Dim cHoraCopia As String = aDatosConfiguracion(6).ToString.Trim
-            cHora.Text = cHoraCopia
+            cHora.Text = aDatosConfiguracion(6).ToString.Trim
             cDiaCopia.Text = IIf(aDatosConfiguracion(7).ToString.Trim = "0", "", aDatosConfiguracion(7).ToString.Trim)
 
             If Mid(aDatosConfiguracion(8).ToString, 1, 1) = "S" Then
@@ -415,7 +414,7 @@ Public Class FrmConfigurar
             For i As Integer = 0 To aDatosConfiguracion.Length - 1
                 cNuevoFicheroConfiguracion &= aDatosConfiguracion(i) & ";"
             Next
-            cNuevoFicheroConfiguracion = Trim((cNuevoFicheroConfiguracion).Substring(0, cNuevoFicheroConfiguracion.Length - 1))
+            cNuevoFicheroConfiguracion = Trim(cNuevoFicheroConfiguracion.Substring(0, cNuevoFicheroConfiguracion.Length - 1))
             'Creamos un nuevo fichero INI con los nuevos datos almacenados actualizando la nueva carga de datos con los ultimos datos grabados
             Call CreaFicheroConDatosPorDefecto(cNuevoFicheroConfiguracion)
         End If
@@ -670,8 +669,8 @@ Public Class FrmConfigurar
 
     Private Sub btnF2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnF2.Click
         oF2Carpeta.ShowDialog()
-        If oF2Carpeta.SelectedPath.ToString.Trim <> "" Then
-            cRutaCopia.Text = oF2Carpeta.SelectedPath.ToString.Trim
+        If oF2Carpeta.SelectedPath.Trim <> "" Then
+            cRutaCopia.Text = oF2Carpeta.SelectedPath.Trim
         End If
 
     End Sub
@@ -716,34 +715,34 @@ Public Class FrmConfigurar
     End Sub
 
     Public Function DimeElNombreDelEstado(ByVal cEstado As String) As String
-        Dim cEstadoNombo As String = ""
+        Dim cEstadoNombre As String = ""
 
         ' Dime el nombre del Estado del servicio 
 
         If cEstado.ToUpper = "RUNNING" Then
-            cEstadoNombo = "INICIADO"
+            cEstadoNombre = "INICIADO"
             cEstServicio.BackColor = Color.FromArgb(152, 255, 84)
             Temporizador.Enabled = False
         ElseIf cEstado.ToUpper = "STOPPED" Then
-            cEstadoNombo = "DETENIDO"
+            cEstadoNombre = "DETENIDO"
             cEstServicio.BackColor = Color.FromArgb(255, 115, 94)
             Temporizador.Enabled = False
         ElseIf cEstado.ToUpper = "STOPPENDING" Then
-            cEstadoNombo = "DETENIENDO EL SERVICIO"
+            cEstadoNombre = "DETENIENDO EL SERVICIO"
             cEstServicio.BackColor = Color.FromArgb(255, 224, 102)
             Temporizador.Enabled = True
         ElseIf cEstado.ToUpper = "STARTPENDING" Then
-            cEstadoNombo = "INICIANDO EL SERVICIO"
+            cEstadoNombre = "INICIANDO EL SERVICIO"
             cEstServicio.BackColor = Color.FromArgb(255, 224, 102)
             Temporizador.Enabled = True
         End If
 
-        Return cEstadoNombo
-    End Function 'DameElNombreDelEstado
+        Return cEstadoNombre
+    End Function 'DimeElNombreDelEstado
 
     Private Sub BtnCrearCopia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCrearCopia.Click
-        Dim lErrorBD1 As Boolean = False
-        Dim lErrorBD As Boolean = False
+        Dim lErrorCopia As Boolean = False
+        Dim lErrorZip As Boolean = False
         Dim cFicheroGenerado As String = ""
         Dim lZipExcedido As Boolean = False
         Dim cFicherosZip As String = ""
@@ -769,7 +768,7 @@ Public Class FrmConfigurar
         If cListaBases <> "" Then cListaBases = Mid(cListaBases, 1, cListaBases.Length - 1)
         aEmpresasSeleccionadas = Split(cListaBases, "-", -1)
 
-        Dim cCadenaConexion As String = "Data Source=" & (cServidor.Text.Trim & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario.Text.Trim & ";Password=" & cClave.Text.Trim)
+        Dim cCadenaConexion As String = "Data Source=" & cServidor.Text.Trim & ";Initial Catalog=GpBusiness00;User ID=" & cUsuario.Text.Trim & ";Password=" & cClave.Text.Trim
         If Mid(cRutaCopia.Text.Trim, Len(cRutaCopia.Text.Trim), 1) = "\" Then cRutaCopia.Text = Mid(cRutaCopia.Text, 1, Len(cRutaCopia.Text) - 1)
         If Dir(cRutaCopia.Text & "\CopiaRapida", vbDirectory) = "" Then
             Try
@@ -777,14 +776,14 @@ Public Class FrmConfigurar
 
             Catch ex As Exception
                 MessageBox.Show("NO SE HA PODIDO CREAR LA CARPETA PARA LAS COPIAS DE SEGURIDAD", MyBase.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                lErrorBD = True
-                lErrorBD1 = True
+                lErrorZip = True
+                lErrorCopia = True
                 FinEspera(False)
                 Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cFicheroGenerado, "ERROR", "99", ex.Message)
             End Try
         End If
 
-        If lErrorBD1 = False Then
+        If lErrorCopia = False Then
             Dim cDia As String
             If oChPordia.Checked Then
                 cDia = "-" & Date.Now.ToShortDateString.Replace("/", "")
@@ -803,16 +802,16 @@ Public Class FrmConfigurar
                     Try
                         conn.Open()
                         RefrescaEspera()
-                        Dim cmd8 As New SqlCommand(cSql, conn)
-                        cmd8.Parameters.AddWithValue("@BaseDatos", aEmpresasSeleccionadas(i).Trim)
-                        cmd8.Parameters.AddWithValue("@Fichero", cFicheroGenerado & cDia & ".bak")
-                        cmd8.CommandTimeout = Val(nTiempoEspera.Text)
-                        cmd8.ExecuteNonQuery()
+                        Dim comando As New SqlCommand(cSql, conn)
+                        comando.Parameters.AddWithValue("@BaseDatos", aEmpresasSeleccionadas(i).Trim)
+                        comando.Parameters.AddWithValue("@Fichero", cFicheroGenerado & cDia & ".bak")
+                        comando.CommandTimeout = Val(nTiempoEspera.Text)
+                        comando.ExecuteNonQuery()
                         conn.Close()
 
                     Catch ex As SqlException
                         Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, cFicheroGenerado, "ERROR", ex.Number, ex.Message)
-                        lErrorBD1 = True
+                        lErrorCopia = True
                         cMensajeCorrecto = "LA COPIA NO SE REALIZO CORRECTAMENTE. NO SE HAN COPIADO LAS BASES DE DATOS "
                         Exit For
                     End Try
@@ -821,7 +820,7 @@ Public Class FrmConfigurar
             Next
 
             'COMPRIMO LAS BBDD SI ASI LO INDICA EL PARAMETRO OCHZIPBASESDEDATOS
-            If (oChZipBasesDeDatos.Checked) And (lErrorBD1 = False) Then
+            If (oChZipBasesDeDatos.Checked) And (lErrorCopia = False) Then
                 IniciaEspera("Comprimiendo la bases de datos. Espere un momento ...")
                 If My.Computer.FileSystem.FileExists(cRutaCopia.Text.Trim & "\CopiaRapida\base_de_datos" & cDia & ".zip.cop") Then
                     My.Computer.FileSystem.DeleteFile(cRutaCopia.Text.Trim & "\CopiaRapida\base_de_datos" & cDia & ".zip.cop")
@@ -837,7 +836,7 @@ Public Class FrmConfigurar
                         oZipBasesDeDatos.Password = cClaveZip.Text
                     End If
                     'recojo los ficheros y los añado al zip
-                    For Each sFichero As String In My.Computer.FileSystem.GetFiles(cRutaCopia.Text.ToString & "\CopiaRapida\", FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
+                    For Each sFichero As String In My.Computer.FileSystem.GetFiles(cRutaCopia.Text & "\CopiaRapida\", FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
                         oZipBasesDeDatos.AddFile(sFichero, "Bases_de_datos")
                     Next
 
@@ -847,7 +846,7 @@ Public Class FrmConfigurar
                     If My.Computer.FileSystem.FileExists(cRutaCopia.Text.Trim & "\CopiaRapida\base_de_datos" & cDia & ".zip.cop") Then
                         My.Computer.FileSystem.DeleteFile(cRutaCopia.Text.Trim & "\CopiaRapida\base_de_datos" & cDia & ".zip.cop")
                     End If
-                    For Each sFichero As String In My.Computer.FileSystem.GetFiles(cRutaCopia.Text.ToString & "\CopiaRapida\", FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
+                    For Each sFichero As String In My.Computer.FileSystem.GetFiles(cRutaCopia.Text & "\CopiaRapida\", FileIO.SearchOption.SearchTopLevelOnly, "*.bak")
                         My.Computer.FileSystem.DeleteFile(sFichero)
                     Next
                 Catch ex As Exception
@@ -857,7 +856,7 @@ Public Class FrmConfigurar
                         cTexto = ". Se restauro el ultimo fichero base_de_datos.zip correcto"
                     End If
                     Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "ERROR", "ZIP Base de datos", ex.Message & cTexto)
-                    lErrorBD = True
+                    lErrorZip = True
                 Finally
                     oZipBasesDeDatos.Dispose()
                 End Try
@@ -929,27 +928,27 @@ Public Class FrmConfigurar
                         My.Computer.FileSystem.MoveFile(cRutaCopia.Text.Trim & "\CopiaRapida\Datos.zip.cop", cRutaCopia.Text.Trim & "\CopiaRapida\Datos.zip")
                         cTexto = ". Se restauro el ultimo fichero Datos.zip correcto"
                     End If
-                    Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, ((cRutaCopia.Text.Trim & "\CopiaRapida")), "ERROR", "ZIP", ex.Message & cTexto)
-                    lErrorBD = True
+                    Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "ERROR", "ZIP", ex.Message & cTexto)
+                    lErrorZip = True
                 Finally
                     oZip.Dispose()
                 End Try
                 If lZipExcedido Then
                     Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "INCIDENCIA", "ZIP", "Los siguientes ficheros no se traspasaron a la copia por superar el tamaño maximo permitido por el sistema operativo:" & "<b></b>" & vbCrLf & cFicherosZip)
-                    lErrorBD = True
+                    lErrorZip = True
                     lZipExcedido = False
                     cFicherosZip = ""
 
                 End If
             End If
 
-            If lErrorBD = False And lErrorBD1 = False Then
-                Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, ((cRutaCopia.Text.Trim & "\CopiaRapida")), "CORRECTO", "0", cMensajeCorrecto)
+            If lErrorZip = False And lErrorCopia = False Then
+                Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "CORRECTO", "0", cMensajeCorrecto)
                 FinEspera(True)
-            ElseIf lErrorBD = False Then
+            ElseIf lErrorZip = False Then
                 Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "CORRECTO", "0", cMensajeCorrecto)
                 FinEspera(True, "Ocurrio un error al realizar la copia", MessageBoxIcon.Error)
-            ElseIf lErrorBD1 = False Then
+            ElseIf lErrorCopia = False Then
                 Call AlmacenaEvento(Date.Now.ToShortDateString, Date.Now.ToShortTimeString, (cRutaCopia.Text.Trim & "\CopiaRapida"), "CORRECTO", "0", cMensajeCorrecto)
                 FinEspera(True, "Ocurrio un error al realizar la copia", MessageBoxIcon.Error)
             Else
@@ -979,9 +978,9 @@ Public Class FrmConfigurar
 
 
     Private Sub TabPrincipal_Selected(ByVal sender As Object, ByVal e As System.Windows.Forms.TabControlEventArgs) Handles TabPrincipal.Selected
-        If e.TabPageIndex = "2" Then
+        If e.TabPageIndex = 2 Then
             Call RecargarListEventos()
-        ElseIf e.TabPageIndex = "1" Then
+        ElseIf e.TabPageIndex = 1 Then
             If oChEmail.Checked And oGbAcceso.Enabled Then
                 oGbEmail.Enabled = True
             Else
@@ -990,22 +989,22 @@ Public Class FrmConfigurar
         End If
     End Sub
 
-    Private Sub olEnventos_ItemSelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.ListViewItemSelectionChangedEventArgs) Handles olEnventos.ItemSelectionChanged
+    Private Sub olEventos_ItemSelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.ListViewItemSelectionChangedEventArgs) Handles olEventos.ItemSelectionChanged
         lblDescripcion.Text = e.Item.SubItems(5).Text.Replace("<b></b>", vbCrLf)
     End Sub
 
     Private Sub BtnReload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnReload.Click
         Call RecargarListEventos()
-        olEnventos.Focus()
+        olEventos.Focus()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        olEnventos.Focus()
+    Private Sub BtnEliminarHistorial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEliminarHistorial.Click
+        olEventos.Focus()
         If MessageBox.Show("¿Esta seguro que desea eliminar el historial?", MyBase.Text, MessageBoxButtons.OKCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.OK Then
             If File.Exists(cRutaConfiguracionError) Then
                 Try
                     File.Delete(cRutaConfiguracionError)
-                    olEnventos.Items.Clear()
+                    olEventos.Items.Clear()
                     lblDescripcion.Text = ""
                 Catch ex As Exception
                     MessageBox.Show("No se ha podido eliminar el historial de eventos", MyBase.Text)
@@ -1079,7 +1078,7 @@ Public Class FrmConfigurar
     End Sub
 
     Private Sub BtnF1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnF1.Click
-        Help.ShowHelp(BtnF1, Application.StartupPath.ToUpper.ToString.Trim & "\GpConfigurarcopias.chm")
+        Help.ShowHelp(BtnF1, Application.StartupPath.ToUpper.Trim & "\GpConfigurarcopias.chm")
     End Sub
 
     Private Sub BtnF1_MouseHover(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnF1.MouseHover
@@ -1116,8 +1115,8 @@ Public Class FrmConfigurar
 
     Private Sub btnF2Datos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnF2Datos.Click
         oF2Carpeta.ShowDialog()
-        If oF2Carpeta.SelectedPath.ToString.Trim <> "" Then
-            cRutaCarpetaDatos.Text = oF2Carpeta.SelectedPath.ToString.Trim
+        If oF2Carpeta.SelectedPath.Trim <> "" Then
+            cRutaCarpetaDatos.Text = oF2Carpeta.SelectedPath.Trim
         End If
     End Sub
     'AÑADIDO 110726
@@ -1167,7 +1166,7 @@ Public Class FrmConfigurar
         FrmEspera.Timer1.Enabled = True
     End Function
 
-    'ACUTALIZO EL CORREO DESTINATARIO CON EL DE de origen
+    'ACTUALIZO EL CORREO DESTINATARIO CON EL DE de origen
     Private Sub cRemitente_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cRemitente.LostFocus
         If (cDestinatario.Text.Trim() = "") Then
             cDestinatario.Text = cRemitente.Text

@@ -209,17 +209,17 @@ Public Class HerramientaTests
         Using herramienta As New Herramienta
             herramienta.Form.TabPrincipal.SelectedIndex = 2
             Assert.True(Herramienta.Espera(Function() Not Global.GpConfigurarCopias.My.MyProject.Forms.FrmEspera.Visible, 3))
-            Assert.Empty(herramienta.Form.olEnventos.Items)
+            Assert.Empty(herramienta.Form.olEventos.Items)
 
             File.WriteAllLines(Herramienta.Avisos, {"01/02/2026■23:59■/copias/LUNES■CORRECTO■0■Copia hecha", "02/02/2026■23:59■/copias/MARTES■ERROR■911■Primera<b></b>Segunda"})
             herramienta.Form.BtnReload.PerformClick()
-            Assert.Equal({"ERROR", "911", "02/02/2026", "23:59", "/copias/MARTES"}, herramienta.Form.olEnventos.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Take(5).Select(Function(s) s.Text))
-            herramienta.Form.olEnventos.Items(1).Selected = True
+            Assert.Equal({"ERROR", "911", "02/02/2026", "23:59", "/copias/MARTES"}, herramienta.Form.olEventos.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Take(5).Select(Function(s) s.Text))
+            herramienta.Form.olEventos.Items(1).Selected = True
             Assert.Equal("Primera" & vbCrLf & "Segunda", herramienta.Form.lblDescripcion.Text)
 
-            herramienta.Form.Button1.PerformClick()
+            herramienta.Form.BtnEliminarHistorial.PerformClick()
             Assert.False(File.Exists(Herramienta.Avisos))
-            Assert.Empty(herramienta.Form.olEnventos.Items)
+            Assert.Empty(herramienta.Form.olEventos.Items)
         End Using
     End Sub
 End Class
