@@ -5,7 +5,7 @@ Friend Module parametrosGlobales
 
     Public Function Almacenalog(ByVal cTextoLog As String, Optional ByVal cNombreFichero As String = "log.txt") As Boolean
         If cTextoLogAnterior <> cTextoLog Then
-            If System.IO.Directory.Exists("C:\depura.copias") = True Then
+            If System.IO.Directory.Exists("C:\depura.copias") Then
                 If cTextoLog = "[BORRATODO]" Then
                     For Each foundFile As String In My.Computer.FileSystem.GetFiles( _
                                         "c:\depura.copias", _
@@ -15,10 +15,8 @@ Friend Module parametrosGlobales
                     Next
                 Else
                     cTextoLogAnterior = cTextoLog
-                    Dim cLinea As String = ""
-                    cLinea += cTextoLog
                     Dim oFile As System.IO.StreamWriter = System.IO.File.AppendText("c:\depura.copias\" & cNombreFichero)
-                    oFile.WriteLine(cLinea)
+                    oFile.WriteLine(cTextoLog)
                     oFile.Flush()
                     oFile.Close()
                 End If
@@ -31,7 +29,6 @@ Friend Module parametrosGlobales
     Public Function Recursive(ByVal sourceDir As String, ByVal fRecursive As Boolean) As ArrayList
         Dim Subfolder() As String
         Dim FileNames() As String
-        Dim Temp As String = ""
         Dim values As New ArrayList
         If sourceDir.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) = False Then
             sourceDir += System.IO.Path.DirectorySeparatorChar
@@ -54,13 +51,12 @@ Friend Module parametrosGlobales
 
                 Dim index As Integer = Subfolder(i).LastIndexOf(System.IO.Path.DirectorySeparatorChar)
                 Dim Carpeta As String = Subfolder(i).Substring(index + 1, Subfolder(i).Length - (index + 1))
-                Dim Iindex As Integer = noRecursive.IndexOf(Carpeta.ToUpper.Trim)
+                Dim nFiltro As Integer = noRecursive.IndexOf(Carpeta.ToUpper.Trim)
 
                 fFiltrar = False
-                If Iindex > -1 Then
+                If nFiltro > -1 Then
 
-                    Dim letras As Char() = Carpeta
-                    If noRecursive(Iindex).ToString.Length = Carpeta.Trim.Length Then
+                    If noRecursive(nFiltro).ToString.Length = Carpeta.Trim.Length Then
                         Almacenalog("Exacto se salta: " & Carpeta)
                         fFiltrar = True
                     Else
@@ -80,10 +76,8 @@ Friend Module parametrosGlobales
 
         FileNames = System.IO.Directory.GetFiles(sourceDir)
 
-        Dim iUltimo As Integer = 0
-        iUltimo = FileNames.Length - 1
         Try
-            For I As Integer = 0 To iUltimo
+            For I As Integer = 0 To FileNames.Length - 1
                 aFicherosCopia.Add(FileNames(I))
             Next
 
